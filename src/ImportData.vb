@@ -1,0 +1,46 @@
+Imports System.Runtime.Serialization.Formatters.Binary
+Imports System.IO
+Imports System.Drawing
+Imports System.Drawing.Drawing2D
+
+Public Class ImportData
+    Dim datalist As dayindemo
+    Public Sub New()
+        ReDim datalist.data(7)
+    End Sub
+    Public Sub IntLoad()
+        ReDim datalist.data(7)
+    End Sub
+    Public Function InPutData(filepath As String) As Boolean
+        Try
+            Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
+            Dim bytes(fs.Length - 1) As Byte
+            fs.Read(bytes, 0, CInt(fs.Length))
+            fs.Close()
+            datalist = Deserialize(bytes)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+    Public Function GetSize() As Size
+        Try
+            Return datalist.mobansize
+        Catch ex As Exception
+            Dim meweizhi As New Size(100, 100)
+            Return meweizhi
+        End Try
+    End Function
+    Public Function GetOneData(ByRef meweizhi As Point, ByRef mesize As Size, ByRef mefont As Font, ByRef meleixing As String, ByRef onfoo As Boolean, xuhao As Long) As Boolean
+        Try
+            meweizhi = datalist.data(xuhao).meweizhi
+            mesize = datalist.data(xuhao).mesize
+            mefont = datalist.data(xuhao).mefont
+            meleixing = datalist.data(xuhao).meleixing
+            onfoo = datalist.data(xuhao).onfoo
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+End Class
