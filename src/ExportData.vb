@@ -18,6 +18,9 @@ Public Class ExportData
         datalist.data(xuhao).meleixing = meleixing
         datalist.data(xuhao).onfoo = onfoo
     End Sub
+    Public Sub SetSize(mobansize As Size)
+        datalist.mobansize = mobansize
+    End Sub
     Public Function OutData(savepath As String) As Boolean
         Try
             Dim bytes As Byte() = Nothing

@@ -26,6 +26,9 @@ Public Class MDExportData
         datalist.data(sx + 1).zhongdian = zhongdian
         datalist.data(sx + 1).meimg = meimg
     End Sub
+    Public Sub SetSize(mobansize As Size)
+        datalist.mobansize = mobansize
+    End Sub
     Public Function OutData(savepath As String) As Boolean
         Try
             Dim bytes As Byte() = Nothing
