@@ -22,9 +22,22 @@ Module PublicBas
     ''' <returns>反序列化后的结构体</returns>
     Public Function Deserialize(ByVal bytes As Byte()) As Object
         Dim formatter As New BinaryFormatter()
+        formatter.Binder = New TemplateBinder()
         Dim stream As New MemoryStream(bytes)
         Return formatter.Deserialize(stream)
     End Function
+    ''' <summary>
+    ''' 只允许模板文件中的类型反序列化，其他类型抛出异常
+    ''' </summary>
+    Class TemplateBinder
+        Inherits SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            For Each t As Type In {GetType(dayindemo), GetType(dayinlist), GetType(dayinlist()), GetType(MDdayindemo), GetType(MDdayinlist), GetType(MDdayinlist()), GetType(Size), GetType(Point), GetType(Font), GetType(FontStyle), GetType(GraphicsUnit), GetType(Bitmap), GetType(Imaging.Metafile)}
+                If t.FullName = typeName Then Return t
+            Next
+            Throw New SerializationException(typeName)
+        End Function
+    End Class
 
     <Serializable, StructLayout(LayoutKind.Sequential, Pack:=1)> _
     Structure dayindemo

@@ -105,6 +105,13 @@ Public Class TemplateTests
         Assert.False(New ImportData().InPutData(listFile))
         Assert.False(New MDImportData().InPutData(fixedFile))
         Assert.False(New ExportData().OutData(Path.Combine(folder, "no such folder", "x.tpl")))
+        Dim foreignFile As String = Path.Combine(folder, "foreign.tpl")
+        Using stream As FileStream = File.Create(foreignFile)
+            Call New BinaryFormatter().Serialize(stream, New Foreign())
+        End Using
+        Assert.False(New ImportData().InPutData(foreignFile))
+        Assert.False(New MDImportData().InPutData(foreignFile))
+        Assert.False(Foreign.Loaded)
 
         Dim exporter As New MDExportData()
         exporter.AddOneData(Point.Empty, Size.Empty, Nothing, "dropped", "", "", True, Point.Empty, Point.Empty, Nothing)
@@ -114,4 +121,13 @@ Public Class TemplateTests
         Assert.True(importer.InPutData(listFile))
         Assert.Equal(0L, importer.GetZongShu())
     End Sub
+
+    <Serializable>
+    Public Class Foreign
+        Public Shared Loaded As Boolean
+        <OnDeserialized>
+        Private Sub Done(context As StreamingContext)
+            Loaded = True
+        End Sub
+    End Class
 End Class
