@@ -27,8 +27,7 @@ Public Class ImportData
         Try
             Return datalist.mobansize
         Catch ex As Exception
-            Dim meweizhi As New Size(100, 100)
-            Return meweizhi
+            Return New Size(100, 100)
         End Try
     End Function
     Public Function GetOneData(ByRef meweizhi As Point, ByRef mesize As Size, ByRef mefont As Font, ByRef meleixing As String, ByRef onfoo As Boolean, xuhao As Long) As Boolean

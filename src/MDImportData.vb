@@ -27,15 +27,12 @@ Public Class MDImportData
         Try
             Return datalist.mobansize
         Catch ex As Exception
-            Dim meweizhi As New Size(100, 100)
-            Return meweizhi
+            Return New Size(100, 100)
         End Try
     End Function
     Public Function GetZongShu() As Long
         Try
-            Dim sx As Long = 0
-            sx = UBound(datalist.data)
-            Return sx
+            Return UBound(datalist.data)
         Catch ex As Exception
             Return 0
         End Try
